@@ -98,14 +98,6 @@ Partial Public Class HistoryForm
         Await Me.WebView.EnsureCoreWebView2Async(webView2Environment)
     End Sub
 
-    ''' <summary>
-    ''' Runs when EnsureCoreWebView2Async finishes; the navigation and script calls elsewhere need
-    ''' CoreWebView2 to be set.
-    ''' </summary>
-    Private Async Sub OnWebViewInitialized(sender As Object, e As Microsoft.Web.WebView2.Core.CoreWebView2InitializationCompletedEventArgs) Handles WebView.CoreWebView2InitializationCompleted
-
-    End Sub
-
     '========================================================================================================================
     ' WebView2で作成されたウィンドウを開かずにWebView2で開く
     '========================================================================================================================
