@@ -168,7 +168,7 @@ Partial Public Class HistoryForm
     ' [保存]
     '========================================================================================================================
     Private Async Sub OnHistorySaveClick(sender As Object, Optional e As MouseEventArgs = Nothing) Handles ButtonHistorySave.MouseClick
-
+        ButtonOUT_Click(sender, e)
     End Sub
 
     '========================================================================================================================

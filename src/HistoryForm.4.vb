@@ -76,13 +76,15 @@ Partial Public Class HistoryForm
         Dim _pageNumber As Integer = _fileName.IndexOf(DecodeBase64Text(EncodedText15, False))
         Dim _pageTotal As Integer = _fileName.IndexOf(DecodeBase64Text(EncodedText16, False))
 
-        ' Starts at the second marker only when it exists and comes before the first one;
-        ' otherwise the text starts at the first marker.
-        If _pageTotal >= 0 AndAlso _pageNumber > _pageTotal Then
+        ' Starts at the second marker only when it exists and comes before the first one (or
+        ' the first is missing); otherwise at the first marker, or at the start when neither is
+        ' there, so that a page with no orders ends in the no-data label.
+        If _pageTotal >= 0 AndAlso (_pageNumber < 0 OrElse _pageNumber > _pageTotal) Then
             _fileName = _fileName.Substring(_pageTotal)
         Else
-            _fileName = _fileName.Substring(_pageNumber)
+            _fileName = _fileName.Substring(Math.Max(_pageNumber, 0))
         End If
+
         _fileName = _fileName.Replace(DecodeBase64Text(EncodedText14, False), "").Replace(DecodeBase64Text(EncodedText09, False), "")
 
         ' 内容を配列へ分割

@@ -19,12 +19,18 @@ Friend Module Ui
     Friend ReadOnly Messages As New List(Of String)
 
     ''' <summary>
+    ''' The exceptions that went unhandled on the UI thread while the current body ran.
+    ''' </summary>
+    Private ReadOnly _unhandled As New List(Of Exception)
+
+    ''' <summary>
     ''' Called on each timer tick for each open form that is not a message box.
     ''' </summary>
     Friend OnForm As Action(Of Form)
 
     Private Function StartThread() As Thread
         Dim w_Thread As New Thread(Sub()
+                                       AddHandler Application.ThreadException, Sub(sender, e) _unhandled.Add(e.Exception)
                                        For Each w_Action As Action In _work.GetConsumingEnumerable()
                                            w_Action()
                                        Next
@@ -43,12 +49,15 @@ Friend Module Ui
         Dim w_Done As New ManualResetEventSlim()
         _work.Add(Sub()
                       Messages.Clear()
+                      _unhandled.Clear()
                       OnForm = Nothing
                       Dim w_Timer As New System.Windows.Forms.Timer With {.Interval = 100}
                       AddHandler w_Timer.Tick, AddressOf OnTick
                       w_Timer.Start()
                       Try
                           body()
+                          If _unhandled.Count > 0 Then Throw New AggregateException("unhandled on the UI thread", _unhandled)
+
                       Catch ex As Exception
                           w_Error = ex
                       Finally
