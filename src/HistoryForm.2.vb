@@ -33,8 +33,8 @@ Partial Public Class HistoryForm
             'webview2
             WebView.Size = New System.Drawing.Size(Me.Size.Width - 40, Me.Size.Height - RequestLimit)
             'WebView2初期化
-            StartInitializeWebView()
-            ' ButtonPath stays disabled while WebView2 is starting. StartInitializeWebView is not
+            InitializeWebView()
+            ' ButtonPath stays disabled while WebView2 is starting. InitializeWebView is not
             ' awaited, so it is enabled again before initialisation finishes.
             ButtonPath.Enabled = True
 

@@ -84,7 +84,6 @@ Partial Public Class HistoryForm
         Else
             _fileName = _fileName.Substring(Math.Max(_pageNumber, 0))
         End If
-
         _fileName = _fileName.Replace(DecodeBase64Text(EncodedText14, False), "").Replace(DecodeBase64Text(EncodedText09, False), "")
 
         ' 内容を配列へ分割

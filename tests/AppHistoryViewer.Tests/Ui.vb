@@ -57,7 +57,6 @@ Friend Module Ui
                       Try
                           body()
                           If _unhandled.Count > 0 Then Throw New AggregateException("unhandled on the UI thread", _unhandled)
-
                       Catch ex As Exception
                           w_Error = ex
                       Finally
