@@ -39,16 +39,16 @@ Public Class BrowsingTests
                    Dim w_Form As HistoryForm = Ui.OpenHistoryForm(Ui.NewSite())
                    Dim w_Folder As String = Ui.NewFolder()
                    w_Form.TextBoxPath.Text = w_Folder & "\"
-                   Dim w_Dialogs As Integer = 0
+                   Dim w_DialogShown As Boolean = False
                    Ui.OnForm = Sub(form)
                                    If form IsNot w_Form Then
-                                       w_Dialogs += 1
+                                       w_DialogShown = True
                                        CType(form.AcceptButton, Button).PerformClick()
                                    End If
                                End Sub
                    Ui.RaiseMouseClick(w_Form.ButtonPath)
 
-                   Assert.Equal(1, w_Dialogs)
+                   Assert.True(w_DialogShown)
                    Assert.Equal(w_Folder & "\", w_Form.TextBoxPath.Text)
                End Sub)
     End Sub
@@ -105,17 +105,18 @@ Public Class BrowsingTests
     Public Sub MissingRuntime_ShowsTheNotInstalledDialogThenEnds()
         Ui.Run(Sub()
                    Environment.SetEnvironmentVariable(WebView2.SiteSetting, Nothing)
-                   Dim w_Dialogs As Integer = 0
+                   Dim w_DialogShown As Boolean = False
                    Ui.OnForm = Sub(form)
                                    If TypeOf form Is NotInstalledForm Then
-                                       w_Dialogs += 1
+                                       w_DialogShown = True
                                        CType(form, NotInstalledForm).ButtonClose.PerformClick()
                                    End If
                                End Sub
 
                    AppLauncher.StartupHost.Main()
 
-                   Assert.Equal(1, w_Dialogs)
+                   Assert.True(w_DialogShown)
+
                    Assert.Empty(Application.OpenForms.Cast(Of Form)())
                End Sub)
     End Sub

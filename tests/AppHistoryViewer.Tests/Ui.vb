@@ -11,7 +11,7 @@ Imports System.Threading
 Friend Module Ui
 
     Private ReadOnly _work As New System.Collections.Concurrent.BlockingCollection(Of Action)
-    Private ReadOnly _thread As Thread = StartThread()
+    Private _thread As Thread
 
     ''' <summary>
     ''' The texts of the message boxes closed while the current body ran.
@@ -45,8 +45,12 @@ Friend Module Ui
     ''' closed.
     ''' </summary>
     Friend Sub Run(ByVal body As Action)
+        ' Started here, not by the module's initializer: a thread that touches the module while
+        ' that initializer still runs can wait for it forever under Mono.
+        If _thread Is Nothing Then _thread = StartThread()
         Dim w_Error As Exception = Nothing
         Dim w_Done As New ManualResetEventSlim()
+
         _work.Add(Sub()
                       Messages.Clear()
                       _unhandled.Clear()
@@ -71,12 +75,19 @@ Friend Module Ui
         If w_Error IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(w_Error).Throw()
     End Sub
 
+    ''' <summary>
+    ''' The message boxes whose text is kept already; one that opened too late for the first
+    ''' Close is closed again on the next tick.
+    ''' </summary>
+    Private ReadOnly _messageBoxes As New HashSet(Of Form)
+
     Private Sub OnTick(sender As Object, e As EventArgs)
         For Each w_Form As Form In Application.OpenForms.Cast(Of Form)().ToList()
             Dim w_Text As FieldInfo = w_Form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If w_Text IsNot Nothing Then
-                Messages.Add(CStr(w_Text.GetValue(w_Form)))
+                If _messageBoxes.Add(w_Form) Then Messages.Add(CStr(w_Text.GetValue(w_Form)))
                 w_Form.Close()
+
             ElseIf OnForm IsNot Nothing Then
                 OnForm(w_Form)
             End If
