@@ -19,8 +19,8 @@ Public Class ExportOptions
         Dim w_Section As String = Nothing
         For Each w_Line As String In IO.File.ReadAllLines(IniFilePath)
             Dim w_Text As String = w_Line.Trim()
-            If w_Text.StartsWith("[") AndAlso w_Text.EndsWith("]") Then
-                w_Section = w_Text.Substring(1, w_Text.Length - 2).Trim()
+            If SectionOf(w_Text) IsNot Nothing Then
+                w_Section = SectionOf(w_Text)
             ElseIf IsKeyLine(w_Section, w_Text, section, key) Then
                 Return w_Text.Substring(w_Text.IndexOf("="c) + 1).Trim()
             End If
@@ -40,8 +40,8 @@ Public Class ExportOptions
         Dim w_InsertAt As Integer = -1
         For w_Index As Integer = 0 To w_Lines.Count - 1
             Dim w_Text As String = w_Lines(w_Index).Trim()
-            If w_Text.StartsWith("[") AndAlso w_Text.EndsWith("]") Then
-                w_Section = w_Text.Substring(1, w_Text.Length - 2).Trim()
+            If SectionOf(w_Text) IsNot Nothing Then
+                w_Section = SectionOf(w_Text)
                 If String.Equals(w_Section, section, StringComparison.OrdinalIgnoreCase) Then w_InsertAt = w_Index + 1
             ElseIf IsKeyLine(w_Section, w_Text, section, key) Then
                 w_Lines(w_Index) = key & "=" & value
@@ -59,6 +59,14 @@ Public Class ExportOptions
         w_Lines.Insert(w_InsertAt, key & "=" & value)
         IO.File.WriteAllLines(IniFilePath, w_Lines)
     End Sub
+
+    ''' <summary>
+    ''' The section that a [section] line opens, or Nothing for any other line.
+    ''' </summary>
+    Private Shared Function SectionOf(ByVal text As String) As String
+        If text.StartsWith("[") AndAlso text.EndsWith("]") Then Return text.Substring(1, text.Length - 2).Trim()
+        Return Nothing
+    End Function
 
     ''' <summary>
     ''' True when text is a key=value line of the wanted key, in the wanted section.
