@@ -30,13 +30,16 @@ Namespace Microsoft.Web.WebView2.Core
         Public ReadOnly Property Settings As New CoreWebView2Settings
 
         ''' <summary>
-        ''' Loads the page for uri, unless a NavigationStarting handler cancels; a meta refresh on
-        ''' the page sends the browser on to its URL.
+        ''' Loads the page for uri, unless a NavigationStarting handler cancels; NavigationCompleted
+        ''' follows either way. A meta refresh on the page sends the browser on to its URL.
         ''' </summary>
         Public Sub Navigate(ByVal uri As String)
             Dim w_Starting As New CoreWebView2NavigationStartingEventArgs(uri)
             _view.RaiseNavigationStarting(w_Starting)
-            If w_Starting.Cancel Then Return
+            If w_Starting.Cancel Then
+                _view.RaiseNavigationCompleted(New CoreWebView2NavigationCompletedEventArgs())
+                Return
+            End If
 
             _source = New Uri(uri)
             Dim w_File As String = System.IO.Path.Combine(_siteFolder, System.Uri.UnescapeDataString(_source.AbsolutePath).TrimStart("/"c) & ".html")

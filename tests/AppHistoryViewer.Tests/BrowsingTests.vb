@@ -81,6 +81,8 @@ Public Class BrowsingTests
                    Assert.NotEmpty(Assert.Single(Ui.Messages))
                    Assert.Equal(w_Source, w_Form.WebView.Source)
                    Assert.Contains("2024年1月5日", Ui.PageText(w_Form))
+                   Assert.True(w_Form.ButtonHistorySave.Enabled)
+                   Assert.Equal("注文履歴保存", w_Form.ButtonHistorySave.Text)
                End Sub)
     End Sub
 
