@@ -19,8 +19,9 @@ Public Class ExportOptions
         Dim w_Section As String = Nothing
         For Each w_Line As String In IO.File.ReadAllLines(IniFilePath)
             Dim w_Text As String = w_Line.Trim()
-            If SectionOf(w_Text) IsNot Nothing Then
-                w_Section = SectionOf(w_Text)
+            Dim w_Opened As String = SectionOf(w_Text)
+            If w_Opened IsNot Nothing Then
+                w_Section = w_Opened
             ElseIf IsKeyLine(w_Section, w_Text, section, key) Then
                 Return w_Text.Substring(w_Text.IndexOf("="c) + 1).Trim()
             End If
@@ -40,8 +41,9 @@ Public Class ExportOptions
         Dim w_InsertAt As Integer = -1
         For w_Index As Integer = 0 To w_Lines.Count - 1
             Dim w_Text As String = w_Lines(w_Index).Trim()
-            If SectionOf(w_Text) IsNot Nothing Then
-                w_Section = SectionOf(w_Text)
+            Dim w_Opened As String = SectionOf(w_Text)
+            If w_Opened IsNot Nothing Then
+                w_Section = w_Opened
                 If String.Equals(w_Section, section, StringComparison.OrdinalIgnoreCase) Then w_InsertAt = w_Index + 1
             ElseIf IsKeyLine(w_Section, w_Text, section, key) Then
                 w_Lines(w_Index) = key & "=" & value
