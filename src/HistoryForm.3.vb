@@ -180,6 +180,8 @@ Partial Public Class HistoryForm
 
     'WebView2 の初期化完了後の処理
     Private Async Sub OnWebViewInitialized(sender As Object, e As CoreWebView2InitializationCompletedEventArgs) Handles WebView.CoreWebView2InitializationCompleted
+        ' 初期化に失敗した場合は CoreWebView2 がないため何もしない (InitializeWebView 側で処理)
+        If e.IsSuccess = False Then Exit Sub
         '新しいウィンドウを開かせない
         AddHandler WebView.CoreWebView2.NewWindowRequested, AddressOf OnNewWindowRequested
         ' Runs before any page script in each new document, so script calls to window.open get

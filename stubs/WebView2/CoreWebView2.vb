@@ -178,6 +178,12 @@ Namespace Microsoft.Web.WebView2.Core
 
     Public Class CoreWebView2InitializationCompletedEventArgs
         Inherits EventArgs
+
+        Friend Sub New(ByVal isSuccess As Boolean)
+            Me.IsSuccess = isSuccess
+        End Sub
+
+        Public ReadOnly Property IsSuccess As Boolean
     End Class
 
     Public Class CoreWebView2NavigationCompletedEventArgs

@@ -66,7 +66,7 @@ Namespace Microsoft.Web.WebView2.WinForms
         ''' <summary>
         ''' Creates the core on a later turn of the message loop, then loads Source. Fails with
         ''' WebView2RuntimeNotFoundException when the site setting is missing or its folder isn't
-        ''' there.
+        ''' there; CoreWebView2InitializationCompleted is raised either way, before the failure.
         ''' </summary>
         Public Async Function EnsureCoreWebView2Async(Optional environment As CoreWebView2Environment = Nothing) As Task
             Await Task.Yield()
@@ -74,11 +74,12 @@ Namespace Microsoft.Web.WebView2.WinForms
 
             Dim w_Site As String = System.Environment.GetEnvironmentVariable(SiteSetting)
             If String.IsNullOrEmpty(w_Site) OrElse Not IO.Directory.Exists(w_Site) Then
+                RaiseEvent CoreWebView2InitializationCompleted(Me, New CoreWebView2InitializationCompletedEventArgs(False))
                 Throw New WebView2RuntimeNotFoundException(New IO.FileNotFoundException("指定されたファイルが見つかりません。"))
             End If
 
             _coreWebView2 = New CoreWebView2(Me, w_Site)
-            RaiseEvent CoreWebView2InitializationCompleted(Me, New CoreWebView2InitializationCompletedEventArgs())
+            RaiseEvent CoreWebView2InitializationCompleted(Me, New CoreWebView2InitializationCompletedEventArgs(True))
             If _source IsNot Nothing Then _coreWebView2.Navigate(_source.AbsoluteUri)
         End Function
 

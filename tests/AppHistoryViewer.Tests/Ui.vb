@@ -31,6 +31,8 @@ Friend Module Ui
     Private Function StartThread() As Thread
         Dim w_Thread As New Thread(Sub()
                                        AddHandler Application.ThreadException, Sub(sender, e) _unhandled.Add(e.Exception)
+                                       WindowsFormsSynchronizationContext.AutoInstall = False
+                                       SynchronizationContext.SetSynchronizationContext(New RecordingContext())
                                        For Each w_Action As Action In _work.GetConsumingEnumerable()
                                            w_Action()
                                        Next
@@ -39,6 +41,35 @@ Friend Module Ui
         w_Thread.Start()
         Return w_Thread
     End Function
+
+    ''' <summary>
+    ''' Windows Forms' context, but what a posted callback throws (such as an Async Sub's failure) is
+    ''' kept as unhandled, as .NET Framework raises it through Application.ThreadException where Mono
+    ''' drops it.
+    ''' </summary>
+    Private Class RecordingContext
+        Inherits SynchronizationContext
+
+        Private ReadOnly _forms As New WindowsFormsSynchronizationContext()
+
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            _forms.Post(Sub(value)
+                            Try
+                                d(value)
+                            Catch ex As Exception
+                                _unhandled.Add(ex)
+                            End Try
+                        End Sub, state)
+        End Sub
+
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            _forms.Send(d, state)
+        End Sub
+
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return Me
+        End Function
+    End Class
 
     ''' <summary>
     ''' Runs body on the UI thread and rethrows what it throws. Every form still open afterwards is
