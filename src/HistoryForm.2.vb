@@ -202,6 +202,7 @@ Partial Public Class HistoryForm
             ' The "\" is added so that later GetDirectoryName calls return this folder itself.
             TextBoxPath.Text = w_FolderBrowserDialog.SelectedPath & "\"
         End If
+        w_FolderBrowserDialog.Dispose()
 
     End Sub
 
@@ -268,9 +269,10 @@ Partial Public Class HistoryForm
     '========================================================================================================================
     Private Sub OnFormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            'ウィンドウサイズ
-            _exportOptions.WriteValue("APP_SETTING", "WINDOW_SIZE_HEIGHT", Me.Size.Height.ToString())
-            _exportOptions.WriteValue("APP_SETTING", "WINDOW_SIZE_WIDTH", Me.Size.Width.ToString())
+            'ウィンドウサイズ （最大化・最小化中は通常表示のサイズ）
+            Dim w_Size As System.Drawing.Size = If(Me.WindowState = FormWindowState.Normal, Me.Size, Me.RestoreBounds.Size)
+            _exportOptions.WriteValue("APP_SETTING", "WINDOW_SIZE_HEIGHT", w_Size.Height.ToString())
+            _exportOptions.WriteValue("APP_SETTING", "WINDOW_SIZE_WIDTH", w_Size.Width.ToString())
 
         Catch ex As Exception
 

@@ -169,11 +169,13 @@ Partial Public Class HistoryForm
         Catch ex As Exception
             'ランタイムが見つからない場合はダイアログを表示して終了
             If ex.InnerException IsNot Nothing AndAlso ex.InnerException.ToString().IndexOf("指定されたファイルが見つかりません。") >= 0 Then
-                ' This check relies on the localized runtime error text, and any other failure is
-                ' caught with no action, leaving the form open.
+                ' This check relies on the localized runtime error text. Any other failure shows an
+                ' error message and leaves the form open.
                 AppLauncher.StartupHost.WebViewRuntimeDialog.ShowDialog()
                 Me.Close()
                 Me.Dispose()
+            Else
+                MessageBox.Show(Me, "[初期化]Webコントロールに問題が発生しました。", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         End Try
     End Sub
