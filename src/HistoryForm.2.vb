@@ -252,6 +252,8 @@ Partial Public Class HistoryForm
 
                 '遷移をキャンセルする
                 e.Cancel = True
+                ' 保存のファイル名は表示中のページのURLから作る
+                _formState.SourceUri = WebView.Source
             End If
 
         Catch ex As Exception

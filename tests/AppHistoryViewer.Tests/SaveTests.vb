@@ -73,10 +73,12 @@ Public Class SaveTests
     End Sub
 
     <Fact>
-    Public Sub SecondPage_IsNamedFromItsStartIndex()
+    Public Sub SecondPage_IsNamedFromItsStartIndexEvenAfterALinkToAnotherHostIsBlocked()
         Ui.Run(Sub()
                    Dim w_Form As HistoryForm = Ui.OpenHistoryForm(Ui.NewSite())
                    Ui.ClickLink(w_Form, "次へ")
+                   Ui.ClickLink(w_Form, "他のサイト")
+                   Ui.WaitFor(Function() Ui.Messages.Count > 0)
 
                    Assert.EndsWith("2024_02.csv", Assert.Single(Save(w_Form, w_Form.RadioButtonSaveTypeCSV, Ui.NewFolder())))
                End Sub)
