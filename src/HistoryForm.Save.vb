@@ -154,7 +154,7 @@ Partial Public Class HistoryForm
                             ' DateTime.Parse uses the current culture. A line it cannot read
                             ' throws, and the outer Catch abandons the whole export, not just
                             ' this order.
-                            _pageEntries(_rowIndex).Timestamp = DateTime.Parse(_lastLine)
+                            _pageEntries(_rowIndex).OrderDate = DateTime.Parse(_lastLine)
                             _formState.Tags(1) = _lastLine
 
                             _formState.Priority = 1
@@ -171,15 +171,15 @@ Partial Public Class HistoryForm
                             If IsNumeric(_lastLine.Replace(DecodeBase64Text(EncodedText17, True), "").Replace(",", "").Replace(" ", "")) Then
                                 ' The EncodedText17 marker, commas and spaces are removed
                                 ' before parsing, so "12,800" becomes 12800.
-                                _pageEntries(_rowIndex).Version = Integer.Parse(_lastLine.Replace(DecodeBase64Text(EncodedText17, True), "").Replace(",", "").Replace(" ", ""))
+                                _pageEntries(_rowIndex).Total = Integer.Parse(_lastLine.Replace(DecodeBase64Text(EncodedText17, True), "").Replace(",", "").Replace(" ", ""))
                             Else
                                 ' 数値でない場合 , 0 を代入
-                                _pageEntries(_rowIndex).Version = 0
+                                _pageEntries(_rowIndex).Total = 0
                             End If
                             _formState.Priority = 2
 
                         ElseIf _formState.Tags(1).Contains(DecodeBase64Text(EncodedText31, False)) Then
-                            _pageEntries(_rowIndex).Version = 0
+                            _pageEntries(_rowIndex).Total = 0
                             _formState.Priority = 2
                         End If
 
@@ -519,8 +519,8 @@ Partial Public Class HistoryForm
                 ' them.
                 For _tableDepth As Integer = 1 To _rowIndex
                     _outputText = _outputText & "<div class=""dl-area"">" & vbNewLine & "<div class=""ht-area"">" & vbNewLine &
-                                  DecodeBase64Text(EncodedText110, False) & _pageEntries(_tableDepth).Timestamp.ToString("yyyy年MM月dd日") & "</h2></li></ul>" & vbNewLine &
-                                  DecodeBase64Text(EncodedText111, False) & _pageEntries(_tableDepth).Version.ToString("N0") & DecodeBase64Text(EncodedText112, False) & vbNewLine &
+                                  DecodeBase64Text(EncodedText110, False) & _pageEntries(_tableDepth).OrderDate.ToString("yyyy年MM月dd日") & "</h2></li></ul>" & vbNewLine &
+                                  DecodeBase64Text(EncodedText111, False) & _pageEntries(_tableDepth).Total.ToString("N0") & DecodeBase64Text(EncodedText112, False) & vbNewLine &
                                   "</div><br>" & vbNewLine
 
                     For _cellIndex As Integer = 1 To _pageEntries(_tableDepth).Keys.Length - 1
@@ -609,7 +609,7 @@ Partial Public Class HistoryForm
 
                 ' The file name uses the year of the first parsed order, entry 1, together
                 ' with the format-specific part.
-                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).Timestamp.ToString("yyyy"), DecodeBase64Text(EncodedText23, False), _formState.SourceUri)
+                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText23, False), _formState.SourceUri)
                 _formState.Title = Path.GetFileName(_htmlText)
                 File.WriteAllText(_htmlText, _outputText, _encoding)
 
@@ -654,9 +654,9 @@ Partial Public Class HistoryForm
                         ' The date goes on every row, but the total only on the first row of
                         ' each order; later rows leave that field empty.
                         If _hasWritten Then
-                            _outputText = _outputText & DecodeBase64Text(EncodedText10, False) & _pageEntries(_maxRetries).Timestamp.ToString("yyyy年MM月dd日") & DecodeBase64Text(EncodedText11, False) & CStr(_pageEntries(_maxRetries).Version) & DecodeBase64Text(EncodedText11, False)
+                            _outputText = _outputText & DecodeBase64Text(EncodedText10, False) & _pageEntries(_maxRetries).OrderDate.ToString("yyyy年MM月dd日") & DecodeBase64Text(EncodedText11, False) & _pageEntries(_maxRetries).Total & DecodeBase64Text(EncodedText11, False)
                         Else
-                            _outputText = _outputText & DecodeBase64Text(EncodedText10, False) & _pageEntries(_maxRetries).Timestamp.ToString("yyyy年MM月dd日") & DecodeBase64Text(EncodedText11, False) & DecodeBase64Text(EncodedText11, False)
+                            _outputText = _outputText & DecodeBase64Text(EncodedText10, False) & _pageEntries(_maxRetries).OrderDate.ToString("yyyy年MM月dd日") & DecodeBase64Text(EncodedText11, False) & DecodeBase64Text(EncodedText11, False)
                         End If
 
                         _outputText = _outputText & _pageEntries(_maxRetries).Keys(_bufferOffset) & DecodeBase64Text(EncodedText11, False) & _pageEntries(_maxRetries).Values(_bufferOffset) & DecodeBase64Text(EncodedText10, False) & vbNewLine
@@ -667,7 +667,7 @@ Partial Public Class HistoryForm
                     _hasWritten = True
                 Next
 
-                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).Timestamp.ToString("yyyy"), DecodeBase64Text(EncodedText24, False), _formState.SourceUri)
+                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText24, False), _formState.SourceUri)
                 _formState.Title = Path.GetFileName(_htmlText)
                 File.WriteAllText(_htmlText, _outputText, _encoding)
 
@@ -706,16 +706,16 @@ Partial Public Class HistoryForm
 
                     ' One block per order: a date line and a total line in yen, then
                     ' alternating name and value lines for each item.
-                    _outputText = _outputText & _pageEntries(_nodeDepth).Timestamp.ToString("注文日： yyyy年MM月dd日") &
+                    _outputText = _outputText & _pageEntries(_nodeDepth).OrderDate.ToString("注文日： yyyy年MM月dd日") &
                                   vbNewLine & "合計：" &
-                                  CStr(_pageEntries(_nodeDepth).Version) & "円" & vbNewLine
+                                  _pageEntries(_nodeDepth).Total & "円" & vbNewLine
 
                     For _rowsSkipped As Integer = 1 To _pageEntries(_nodeDepth).Keys.Length - 1
                         _outputText = _outputText & _pageEntries(_nodeDepth).Keys(_rowsSkipped) & vbNewLine & _pageEntries(_nodeDepth).Values(_rowsSkipped) & vbNewLine
                     Next
                 Next
 
-                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).Timestamp.ToString("yyyy"), DecodeBase64Text(EncodedText25, False), _formState.SourceUri)
+                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText25, False), _formState.SourceUri)
                 _formState.Title = Path.GetFileName(_htmlText)
                 File.WriteAllText(_htmlText, _outputText, _encoding)
 

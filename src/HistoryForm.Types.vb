@@ -21,8 +21,8 @@ Partial Public Class HistoryForm
     ''' A copied record still shares its Keys and Values arrays.
     ''' </summary>
     Private Structure OrderRecord
-        Public Timestamp As DateTime
-        Public Version As Integer
+        Public OrderDate As DateTime
+        Public Total As Integer
         Public Keys As String()
         Public Values As String()
     End Structure
