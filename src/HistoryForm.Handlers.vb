@@ -44,11 +44,11 @@ Partial Public Class HistoryForm
             '------------------------------------------------------------
             ' 変数設定
             '------------------------------------------------------------
-            _formState.Tags = New String(4) {}
-            _formState.Tags(1) = ""
-            _formState.Tags(2) = ""
-            _formState.Tags(3) = ""
-            _formState.Tags(4) = ""
+            _formState.RecentLines = New String(4) {}
+            _formState.RecentLines(1) = ""
+            _formState.RecentLines(2) = ""
+            _formState.RecentLines(3) = ""
+            _formState.RecentLines(4) = ""
             _formState.IsRequired = False
             _formState.IsLocked = False
 
@@ -139,12 +139,12 @@ Partial Public Class HistoryForm
         Try
 
             'ユーザーのインタラプトフラグがOFFならば
-            If _formState.IsEnabled = False Then
+            If _formState.IsOpeningHistory = False Then
                 ' And evaluates both sides, so WebView.CoreWebView2 is read even when WebView is
                 ' Nothing.
                 If WebView IsNot Nothing And WebView.CoreWebView2 IsNot Nothing Then
                     ' ボタンの２度押し対応 （処理後設定）
-                    _formState.IsEnabled = True
+                    _formState.IsOpeningHistory = True
 
                     'URLに飛ぶ （History）
                     WebView.CoreWebView2.Navigate(DecodeBase64Text(EncodedText02, False))
@@ -160,7 +160,7 @@ Partial Public Class HistoryForm
         Finally
             ' This runs even when the first If was skipped, so the flag is always False after a
             ' click.
-            _formState.IsEnabled = False
+            _formState.IsOpeningHistory = False
         End Try
     End Sub
 
@@ -233,7 +233,7 @@ Partial Public Class HistoryForm
             _formState.SourceUri = New Uri(e.Uri)
             '出力結果をクリア
             LabelOutPutResult.Text = ""
-            _formState.Title = ""
+            _formState.OutputFileName = ""
             'ページ表示中
             SetSaveButtonViewing(False)
 
@@ -321,14 +321,14 @@ Partial Public Class HistoryForm
     '========================================================================================================================
     '履歴追加
     '========================================================================================================================
-    Private Sub PushRecentPath(ByVal path As String)
+    Private Sub PushRecentLine(ByVal line As String)
         '古い物を更に古くする
-        _formState.Tags(4) = _formState.Tags(3)
-        _formState.Tags(3) = _formState.Tags(2)
-        _formState.Tags(2) = _formState.Tags(1)
+        _formState.RecentLines(4) = _formState.RecentLines(3)
+        _formState.RecentLines(3) = _formState.RecentLines(2)
+        _formState.RecentLines(2) = _formState.RecentLines(1)
 
         '最新を設定
-        _formState.Tags(1) = path
+        _formState.RecentLines(1) = line
     End Sub
 
     '========================================================================================================================

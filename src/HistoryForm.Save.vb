@@ -9,20 +9,20 @@ Partial Public Class HistoryForm
 
     Private Async Sub ButtonOUT_Click(sender As Object, e As EventArgs)
 
-        ' IsHidden guards against re-entry. Once the path check passes it is True, and every
+        ' IsSaveRunning guards against re-entry. Once the path check passes it is True, and every
         ' exit resets it. Without it, a second click during an Await would start a second run
         ' over the same _pageEntries.
-        If _formState.IsHidden Then Exit Sub
+        If _formState.IsSaveRunning Then Exit Sub
 
         SetSaveButtonBusy(True)
 
         LabelOutPutResult.Text = ""
 
-        _formState.Priority = 0
+        _formState.ParseStep = 0
         Dim _rowIndex As Integer = 0
         Dim _rowCount As Integer = 0
 
-        _formState.Title = ""
+        _formState.OutputFileName = ""
 
         ' Slot 0 is a placeholder that is never filled. Real orders start at index 1, so a
         ' length of 1 later means nothing was parsed.
@@ -34,12 +34,12 @@ Partial Public Class HistoryForm
         ' 保存先、テキスト チェック 
         If String.IsNullOrEmpty(Me.TextBoxPath.Text) Or Not IO.Directory.Exists(Me.TextBoxPath.Text) Then
             MessageBox.Show(Me, "保存先に問題があります。", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            _formState.IsHidden = False
+            _formState.IsSaveRunning = False
 
             SetSaveButtonBusy(False)
             Exit Sub
         Else
-            _formState.IsHidden = True
+            _formState.IsSaveRunning = True
         End If
 
         Dim _fileName As String
@@ -56,7 +56,7 @@ Partial Public Class HistoryForm
 
                 If Not _isCancelled Then
                     MessageBox.Show(Me, DecodeBase64Text(EncodedText120, False), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    _formState.IsHidden = False
+                    _formState.IsSaveRunning = False
                     SetSaveButtonBusy(False)
                     Exit Sub
                 End If
@@ -66,7 +66,7 @@ Partial Public Class HistoryForm
 
         Catch _ioError As Exception
             MessageBox.Show(Me, "[初期画面確認]Webコントロールに問題が発生しました。", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            _formState.IsHidden = False
+            _formState.IsSaveRunning = False
             SetSaveButtonBusy(False)
 
             LabelOutPutResult.Text = "出力に失敗しました。"
@@ -100,10 +100,10 @@ Partial Public Class HistoryForm
 
                 ' Per-order tags and flags are cleared so one order's state cannot carry into
                 ' the next.
-                _formState.Tags(1) = ""
-                _formState.Tags(2) = ""
-                _formState.Tags(3) = ""
-                _formState.Tags(4) = ""
+                _formState.RecentLines(1) = ""
+                _formState.RecentLines(2) = ""
+                _formState.RecentLines(3) = ""
+                _formState.RecentLines(4) = ""
 
                 Dim _orderCount As Integer = 0
                 _isFirstPage = False
@@ -136,7 +136,7 @@ Partial Public Class HistoryForm
                         Continue For
                     End If
 
-                    If _formState.Priority = 0 Then
+                    If _formState.ParseStep = 0 Then
                         ' 注文日の取得
                         If _lastLine.Contains(DecodeBase64Text(EncodedText18, False)) Then _rowCount = 1
                         ' Only an EncodedText18 line resets _rowCount to 1; the other two
@@ -155,18 +155,18 @@ Partial Public Class HistoryForm
                             ' throws, and the outer Catch abandons the whole export, not just
                             ' this order.
                             _pageEntries(_rowIndex).OrderDate = DateTime.Parse(_lastLine)
-                            _formState.Tags(1) = _lastLine
+                            _formState.RecentLines(1) = _lastLine
 
-                            _formState.Priority = 1
+                            _formState.ParseStep = 1
                         End If
 
-                        PushRecentPath(_lastLine)
+                        PushRecentLine(_lastLine)
 
-                    ElseIf _formState.Priority = 1 Then
-                        ' Tags(1) still holds the line stored at the date step. The total is
+                    ElseIf _formState.ParseStep = 1 Then
+                        ' RecentLines(1) still holds the line stored at the date step. The total is
                         ' read only if it equals EncodedText21; an EncodedText31 match records
-                        ' 0. If neither matches, Priority stays 1 and the next line is tried.
-                        If _formState.Tags(1).Equals(DecodeBase64Text(EncodedText21, False)) Then
+                        ' 0. If neither matches, ParseStep stays 1 and the next line is tried.
+                        If _formState.RecentLines(1).Equals(DecodeBase64Text(EncodedText21, False)) Then
                             ' 価格は数値か？
                             If IsNumeric(_lastLine.Replace(DecodeBase64Text(EncodedText17, True), "").Replace(",", "").Replace(" ", "")) Then
                                 ' The EncodedText17 marker, commas and spaces are removed
@@ -176,19 +176,19 @@ Partial Public Class HistoryForm
                                 ' 数値でない場合 , 0 を代入
                                 _pageEntries(_rowIndex).Total = 0
                             End If
-                            _formState.Priority = 2
+                            _formState.ParseStep = 2
 
-                        ElseIf _formState.Tags(1).Contains(DecodeBase64Text(EncodedText31, False)) Then
+                        ElseIf _formState.RecentLines(1).Contains(DecodeBase64Text(EncodedText31, False)) Then
                             _pageEntries(_rowIndex).Total = 0
-                            _formState.Priority = 2
+                            _formState.ParseStep = 2
                         End If
 
                         ' 見つかったらフラグを立てる
                         _isFirstPage = True
                         _isSaving = False
-                        PushRecentPath(_lastLine)
+                        PushRecentLine(_lastLine)
 
-                    ElseIf _formState.Priority = 2 Then
+                    ElseIf _formState.ParseStep = 2 Then
                         ' 数字の場合はスルー
                         Dim _lineIndex As Integer
                         ' Lines that are only an integer are dropped in the item state and
@@ -440,37 +440,37 @@ Partial Public Class HistoryForm
                                 _isSaving = True
                                 _formState.IsRequired = False
                                 _isFirstPage = False
-                                PushRecentPath(_lastLine)
+                                PushRecentLine(_lastLine)
 
                             ElseIf _isSaving AndAlso Not _formState.IsRequired Then
                                 _pageEntries(_rowIndex).Values(_orderCount) = _lastLine
                                 _isFirstPage = False
                                 _isSaving = False
-                                PushRecentPath(_lastLine)
+                                PushRecentLine(_lastLine)
 
                             ElseIf _isSaving AndAlso _formState.IsRequired Then
                                 _pageEntries(_rowIndex).Values(_orderCount) = _lastLine
                                 _isFirstPage = True
                                 _isSaving = False
-                                PushRecentPath(_lastLine)
+                                PushRecentLine(_lastLine)
 
                             ElseIf Not _isSaving AndAlso _formState.IsRequired Then
                                 _formState.IsRequired = False
                                 _isSaving = True
                                 _isFirstPage = False
-                                PushRecentPath(_lastLine)
+                                PushRecentLine(_lastLine)
                             End If
                         End If
                     End If
                 Next
 
                 ' Returns to the date search so the next chunk starts a new order.
-                _formState.Priority = 0
+                _formState.ParseStep = 0
             Next
 
         Catch _saveException As Exception
             MessageBox.Show(Me, DecodeBase64Text(EncodedText113, False) & Environment.NewLine & _saveException.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            _formState.IsHidden = False
+            _formState.IsSaveRunning = False
 
             SetSaveButtonBusy(False)
             LabelOutPutResult.Text = "出力に失敗しました。"
@@ -479,7 +479,7 @@ Partial Public Class HistoryForm
 
         ' Only the placeholder slot exists, so no order was parsed.
         If _pageEntries.Length = 1 Then
-            _formState.IsHidden = False
+            _formState.IsSaveRunning = False
             SetSaveButtonBusy(False)
             LabelOutPutResult.Text = "出力データがありません。"
             Exit Sub
@@ -610,10 +610,10 @@ Partial Public Class HistoryForm
                 ' The file name uses the year of the first parsed order, entry 1, together
                 ' with the format-specific part.
                 _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText23, False), _formState.SourceUri)
-                _formState.Title = Path.GetFileName(_htmlText)
+                _formState.OutputFileName = Path.GetFileName(_htmlText)
                 File.WriteAllText(_htmlText, _outputText, _encoding)
 
-                LabelOutPutResult.Text = "[" & _formState.Title & "] " & DecodeBase64Text(EncodedText30, False)
+                LabelOutPutResult.Text = "[" & _formState.OutputFileName & "] " & DecodeBase64Text(EncodedText30, False)
 
             Catch _ioErr As IOException
                 ' This test matches only the Japanese wording of the sharing-violation
@@ -627,7 +627,7 @@ Partial Public Class HistoryForm
                                     Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
 
-                _formState.IsHidden = False
+                _formState.IsSaveRunning = False
 
                 SetSaveButtonBusy(False)
                 Exit Sub
@@ -635,7 +635,7 @@ Partial Public Class HistoryForm
             Catch _fatalException As Exception
                 MessageBox.Show(Me, DecodeBase64Text(EncodedText115, False), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-                _formState.IsHidden = False
+                _formState.IsSaveRunning = False
 
                 SetSaveButtonBusy(False)
                 Exit Sub
@@ -668,10 +668,10 @@ Partial Public Class HistoryForm
                 Next
 
                 _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText24, False), _formState.SourceUri)
-                _formState.Title = Path.GetFileName(_htmlText)
+                _formState.OutputFileName = Path.GetFileName(_htmlText)
                 File.WriteAllText(_htmlText, _outputText, _encoding)
 
-                LabelOutPutResult.Text = "[" & _formState.Title & "] " & DecodeBase64Text(EncodedText30, False)
+                LabelOutPutResult.Text = "[" & _formState.OutputFileName & "] " & DecodeBase64Text(EncodedText30, False)
 
             Catch _pendingIoError As IOException
                 If _pendingIoError.Message.Contains("別のプロセスで使用されているため") Then
@@ -682,7 +682,7 @@ Partial Public Class HistoryForm
                                     Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
 
-                _formState.IsHidden = False
+                _formState.IsSaveRunning = False
 
                 SetSaveButtonBusy(False)
                 Exit Sub
@@ -691,7 +691,7 @@ Partial Public Class HistoryForm
                 MessageBox.Show(Me, DecodeBase64Text(EncodedText117, False),
                                 Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-                _formState.IsHidden = False
+                _formState.IsSaveRunning = False
 
                 SetSaveButtonBusy(False)
                 Exit Sub
@@ -716,10 +716,10 @@ Partial Public Class HistoryForm
                 Next
 
                 _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText25, False), _formState.SourceUri)
-                _formState.Title = Path.GetFileName(_htmlText)
+                _formState.OutputFileName = Path.GetFileName(_htmlText)
                 File.WriteAllText(_htmlText, _outputText, _encoding)
 
-                LabelOutPutResult.Text = "[" & _formState.Title & "] " & DecodeBase64Text(EncodedText30, False)
+                LabelOutPutResult.Text = "[" & _formState.OutputFileName & "] " & DecodeBase64Text(EncodedText30, False)
 
             Catch _lastIoError As IOException
                 If _lastIoError.Message.Contains("別のプロセスで使用されているため") Then
@@ -730,7 +730,7 @@ Partial Public Class HistoryForm
                                     Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
 
-                _formState.IsHidden = False
+                _formState.IsSaveRunning = False
 
                 SetSaveButtonBusy(False)
                 LabelOutPutResult.Text = "出力に失敗しました。"
@@ -740,7 +740,7 @@ Partial Public Class HistoryForm
                 MessageBox.Show(Me, DecodeBase64Text(EncodedText119, False),
                                 Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-                _formState.IsHidden = False
+                _formState.IsSaveRunning = False
 
                 SetSaveButtonBusy(False)
                 LabelOutPutResult.Text = "出力に失敗しました。"
@@ -750,7 +750,7 @@ Partial Public Class HistoryForm
 
         ' Success path: the guard and the button are reset here, as they are on every early
         ' exit.
-        _formState.IsHidden = False
+        _formState.IsSaveRunning = False
         SetSaveButtonBusy(False)
     End Sub
 

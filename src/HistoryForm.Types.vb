@@ -2,17 +2,17 @@ Partial Public Class HistoryForm
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Being a structure, assigning it copies the fields, but the copy shares the Tags and Names
-    ''' arrays.
+    ''' Being a structure, assigning it copies the fields, but the copy shares the RecentLines
+    ''' and Names arrays.
     ''' </summary>
     Private Structure DownloadOptions
-        Public Priority As Integer
-        Public Tags As String()
-        Public IsEnabled As Boolean
-        Public IsHidden As Boolean
+        Public ParseStep As Integer
+        Public RecentLines As String()
+        Public IsOpeningHistory As Boolean
+        Public IsSaveRunning As Boolean
         Public SourceUri As Uri
         Public Names As String()
-        Public Title As String
+        Public OutputFileName As String
         Public IsRequired As Boolean
         Public IsLocked As Boolean
     End Structure
