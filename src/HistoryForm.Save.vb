@@ -326,7 +326,7 @@ Partial Public Class HistoryForm
                         ElseIf RTrim(_lastLine).Equals(DecodeBase64Text(EncodedText69, False)) Then
                             _isFirstPage = False
                             _isSaving = False
-                        ElseIf _lastLine.StartsWith(DecodeBase64Text("1I/BVEZVwVQ=", False)) AndAlso _lastLine.EndsWith(DecodeBase64Text(EncodedText70, False)) Then
+                        ElseIf _lastLine.StartsWith(DecodeBase64Text(EncodedText68, False)) AndAlso _lastLine.EndsWith(DecodeBase64Text(EncodedText70, False)) Then
                             _isFirstPage = False
                             _isSaving = False
                         ElseIf _lastLine.StartsWith(DecodeBase64Text(EncodedText71, False)) Then
@@ -338,7 +338,7 @@ Partial Public Class HistoryForm
                         ElseIf _lastLine.StartsWith(DecodeBase64Text(EncodedText73, False)) Then
                             _isFirstPage = False
                             _isSaving = False
-                        ElseIf _lastLine.Equals(DecodeBase64Text("1I/BVEZVwVQ=", False)) Then
+                        ElseIf _lastLine.Equals(DecodeBase64Text(EncodedText74, False)) Then
                             _isFirstPage = False
                             _isSaving = False
                         ElseIf _lastLine.Equals(DecodeBase64Text(EncodedText76, False)) Then
