@@ -31,7 +31,7 @@ Partial Public Class HistoryForm
             'フォームの前回サイズ設定
             LoadWindowSize()
             'webview2
-            WebView.Size = New System.Drawing.Size(Me.Size.Width - 40, Me.Size.Height - RequestLimit)
+            WebView.Size = New System.Drawing.Size(Me.Size.Width - 40, Me.Size.Height - WebViewHeightMargin)
             'WebView2初期化
             InitializeWebView()
             ' ButtonPath stays disabled while WebView2 is starting. InitializeWebView is not
@@ -124,7 +124,7 @@ Partial Public Class HistoryForm
             ' 見た目の設定
             '------------------------------------------------------------
             'webview2
-            WebView.Size = New System.Drawing.Size(Me.Size.Width - 40, Me.Size.Height - RequestLimit)
+            WebView.Size = New System.Drawing.Size(Me.Size.Width - 40, Me.Size.Height - WebViewHeightMargin)
 
         Catch ex As Exception
 
@@ -412,7 +412,7 @@ Partial Public Class HistoryForm
             Dim w_Stream As New IO.FileStream(w_TempFile, IO.FileMode.Open, IO.FileAccess.Read)
             'データ取得
             Dim w_ReadBinary As Byte() = New Byte(CInt(w_Stream.Length) - 1) {}
-            Dim w_ReadCount As Integer = w_Stream.Read(w_ReadBinary, 0, CInt(w_Stream.Length))
+            w_Stream.Read(w_ReadBinary, 0, CInt(w_Stream.Length))
             'ファイルクローズ
             w_Stream.Close()
 

@@ -15,10 +15,10 @@ Partial Public Class HistoryForm
     Private Const EncodedText05 As String = "aAB0AHQAcABzADoALwAvAHcAdwB3AC4AYQBtAGEAegBvAG4ALgBjAG8ALgBqAHAALwB5AG8AdQByAC0AbwByAGQAZQByAHMALwA="
     Private Const EncodedText06 As String = "aAB0AHQAcABzADoALwAvAHcAdwB3AC4AYQBtAGEAegBvAG4ALgBjAG8ALgBqAHAALwBhAHAALwBzAGkAZwBuAGkAbgA="
     ''' <summary>
-    ''' Const is fixed at compile time, so this limit can only change through a rebuild. It is never
-    ''' set at run time.
+    ''' The height left for the controls above the browser: the browser is the form's height less
+    ''' this.
     ''' </summary>
-    Private Const RequestLimit As Integer = 232
+    Private Const WebViewHeightMargin As Integer = 232
     Private Const EncodedText07 As String = "ZABvAGMAdQBtAGUAbgB0AC4AZwBlAHQARQBsAGUAbQBlAG4AdABzAEIAeQBDAGwAYQBzAHMATgBhAG0AZQAoACcAeQBvAHUAcgAtAG8AcgBkAGUAcgBzAC0AYwBvAG4AdABlAG4AdAAtAGMAbwBuAHQAYQBpAG4AZQByAF8AXwBjAG8AbgB0AGUAbgB0ACcAKQBbADAAXQAuAG8AdQB0AGUAcgBUAGUAeAB0AA=="
     Private Const EncodedText08 As String = "XABuAA=="
     Private Const EncodedText09 As String = "XAB0AFwAbgA="
