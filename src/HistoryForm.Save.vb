@@ -19,7 +19,7 @@ Partial Public Class HistoryForm
         LabelOutPutResult.Text = ""
 
         _formState.ParseStep = 0
-        Dim _rowIndex As Integer = 0
+        Dim _orderCount As Integer = 0
         Dim _rowCount As Integer = 0
 
         _formState.OutputFileName = ""
@@ -42,19 +42,19 @@ Partial Public Class HistoryForm
             _formState.IsSaveRunning = True
         End If
 
-        Dim _fileName As String
+        Dim _pageText As String
 
         Try
-            Dim _isCancelled As Boolean = False
+            Dim _isOrderPage As Boolean = False
             If WebView IsNot Nothing And WebView.CoreWebView2 IsNot Nothing Then
 
-                ' _isCancelled is set when the current source contains any one of three
+                ' _isOrderPage is set when the current source contains any one of three
                 ' markers. Only when none matches does the handler warn and stop.
-                If Not WebView.Source.ToString().IndexOf(DecodeBase64Text(EncodedText03, False)) < 0 Then _isCancelled = True
-                If Not WebView.Source.ToString().IndexOf(DecodeBase64Text(EncodedText04, False)) < 0 Then _isCancelled = True
-                If Not WebView.Source.ToString().IndexOf(DecodeBase64Text(EncodedText05, False)) < 0 Then _isCancelled = True
+                If Not WebView.Source.ToString().IndexOf(DecodeBase64Text(EncodedText03, False)) < 0 Then _isOrderPage = True
+                If Not WebView.Source.ToString().IndexOf(DecodeBase64Text(EncodedText04, False)) < 0 Then _isOrderPage = True
+                If Not WebView.Source.ToString().IndexOf(DecodeBase64Text(EncodedText05, False)) < 0 Then _isOrderPage = True
 
-                If Not _isCancelled Then
+                If Not _isOrderPage Then
                     MessageBox.Show(Me, DecodeBase64Text(EncodedText120, False), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     _formState.IsSaveRunning = False
                     SetSaveButtonBusy(False)
@@ -62,9 +62,9 @@ Partial Public Class HistoryForm
                 End If
             End If
 
-            _fileName = Await WebView.ExecuteScriptAsync(DecodeBase64Text(EncodedText07, False))
+            _pageText = Await WebView.ExecuteScriptAsync(DecodeBase64Text(EncodedText07, False))
 
-        Catch _ioError As Exception
+        Catch _scriptError As Exception
             MessageBox.Show(Me, "[初期画面確認]Webコントロールに問題が発生しました。", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             _formState.IsSaveRunning = False
             SetSaveButtonBusy(False)
@@ -73,24 +73,24 @@ Partial Public Class HistoryForm
             Exit Sub
         End Try
 
-        Dim _pageNumber As Integer = _fileName.IndexOf(DecodeBase64Text(EncodedText15, False))
-        Dim _pageTotal As Integer = _fileName.IndexOf(DecodeBase64Text(EncodedText16, False))
+        Dim _blockMarkerAt As Integer = _pageText.IndexOf(DecodeBase64Text(EncodedText15, False))
+        Dim _otherBlockMarkerAt As Integer = _pageText.IndexOf(DecodeBase64Text(EncodedText16, False))
 
         ' Starts at the second marker only when it exists and comes before the first one (or
         ' the first is missing); otherwise at the first marker, or at the start when neither is
         ' there, so that a page with no orders ends in the no-data label.
-        If _pageTotal >= 0 AndAlso (_pageNumber < 0 OrElse _pageNumber > _pageTotal) Then
-            _fileName = _fileName.Substring(_pageTotal)
+        If _otherBlockMarkerAt >= 0 AndAlso (_blockMarkerAt < 0 OrElse _blockMarkerAt > _otherBlockMarkerAt) Then
+            _pageText = _pageText.Substring(_otherBlockMarkerAt)
         Else
-            _fileName = _fileName.Substring(Math.Max(_pageNumber, 0))
+            _pageText = _pageText.Substring(Math.Max(_blockMarkerAt, 0))
         End If
-        _fileName = _fileName.Replace(DecodeBase64Text(EncodedText14, False), "").Replace(DecodeBase64Text(EncodedText09, False), "")
+        _pageText = _pageText.Replace(DecodeBase64Text(EncodedText14, False), "").Replace(DecodeBase64Text(EncodedText09, False), "")
 
         ' 内容を配列へ分割
         Try
             ' Each piece between the two markers is one order block. RemoveEmptyEntries drops
             ' the empty pieces left between adjacent markers.
-            Dim _headerNames() As String = _fileName.Split(New String() {DecodeBase64Text(EncodedText15, False), DecodeBase64Text(EncodedText16, False)}, StringSplitOptions.RemoveEmptyEntries)
+            Dim _headerNames() As String = _pageText.Split(New String() {DecodeBase64Text(EncodedText15, False), DecodeBase64Text(EncodedText16, False)}, StringSplitOptions.RemoveEmptyEntries)
 
             For Each _orderDate As String In _headerNames
                 ' 空白かチェック
@@ -105,7 +105,7 @@ Partial Public Class HistoryForm
                 _formState.RecentLines(3) = ""
                 _formState.RecentLines(4) = ""
 
-                Dim _orderCount As Integer = 0
+                Dim _itemCount As Integer = 0
                 _isFirstPage = False
                 _isSaving = False
                 _formState.IsRequired = False
@@ -147,14 +147,14 @@ Partial Public Class HistoryForm
                         If _lastLine.Contains(DecodeBase64Text(EncodedText20, False)) Then _rowCount += 1
 
                         If _rowCount = 3 Then
-                            _rowIndex += 1
-                            ' Each accepted date adds one slot, so entries 1 to _rowIndex hold
+                            _orderCount += 1
+                            ' Each accepted date adds one slot, so entries 1 to _orderCount hold
                             ' the orders, in page order.
-                            ReDim Preserve _pageEntries(_rowIndex)
+                            ReDim Preserve _pageEntries(_orderCount)
                             ' DateTime.Parse uses the current culture. A line it cannot read
                             ' throws, and the outer Catch abandons the whole export, not just
                             ' this order.
-                            _pageEntries(_rowIndex).OrderDate = DateTime.Parse(_lastLine)
+                            _pageEntries(_orderCount).OrderDate = DateTime.Parse(_lastLine)
                             _formState.RecentLines(1) = _lastLine
 
                             _formState.ParseStep = 1
@@ -171,15 +171,15 @@ Partial Public Class HistoryForm
                             If IsNumeric(_lastLine.Replace(DecodeBase64Text(EncodedText17, True), "").Replace(",", "").Replace(" ", "")) Then
                                 ' The EncodedText17 marker, commas and spaces are removed
                                 ' before parsing, so "12,800" becomes 12800.
-                                _pageEntries(_rowIndex).Total = Integer.Parse(_lastLine.Replace(DecodeBase64Text(EncodedText17, True), "").Replace(",", "").Replace(" ", ""))
+                                _pageEntries(_orderCount).Total = Integer.Parse(_lastLine.Replace(DecodeBase64Text(EncodedText17, True), "").Replace(",", "").Replace(" ", ""))
                             Else
                                 ' 数値でない場合 , 0 を代入
-                                _pageEntries(_rowIndex).Total = 0
+                                _pageEntries(_orderCount).Total = 0
                             End If
                             _formState.ParseStep = 2
 
                         ElseIf _formState.RecentLines(1).Contains(DecodeBase64Text(EncodedText31, False)) Then
-                            _pageEntries(_rowIndex).Total = 0
+                            _pageEntries(_orderCount).Total = 0
                             _formState.ParseStep = 2
                         End If
 
@@ -190,10 +190,10 @@ Partial Public Class HistoryForm
 
                     ElseIf _formState.ParseStep = 2 Then
                         ' 数字の場合はスルー
-                        Dim _lineIndex As Integer
+                        Dim _number As Integer
                         ' Lines that are only an integer are dropped in the item state and
                         ' never become a name or value.
-                        If Integer.TryParse(_lastLine, _lineIndex) Then
+                        If Integer.TryParse(_lastLine, _number) Then
                             Continue For
                         End If
 
@@ -412,11 +412,11 @@ Partial Public Class HistoryForm
                             ' If this order has no items yet, an empty name and value are put
                             ' at index 1. The output loops then still write a row for the
                             ' order.
-                            If IsNothing(_pageEntries(_rowIndex).Keys) Then
-                                ReDim Preserve _pageEntries(_rowIndex).Keys(_orderCount + 1)
-                                ReDim Preserve _pageEntries(_rowIndex).Values(_orderCount + 1)
-                                _pageEntries(_rowIndex).Keys(_orderCount + 1) = ""
-                                _pageEntries(_rowIndex).Values(_orderCount + 1) = ""
+                            If IsNothing(_pageEntries(_orderCount).Keys) Then
+                                ReDim Preserve _pageEntries(_orderCount).Keys(_itemCount + 1)
+                                ReDim Preserve _pageEntries(_orderCount).Values(_itemCount + 1)
+                                _pageEntries(_orderCount).Keys(_itemCount + 1) = ""
+                                _pageEntries(_orderCount).Values(_itemCount + 1) = ""
                             End If
                         Else
                             ' While IsLocked is set, every unmatched line is treated as an
@@ -431,11 +431,11 @@ Partial Public Class HistoryForm
                             ' Index 0 of both arrays is never used.
                             If _isFirstPage Then
                                 ' 商品名の追加
-                                _orderCount += 1
-                                ReDim Preserve _pageEntries(_rowIndex).Keys(_orderCount)
-                                ReDim Preserve _pageEntries(_rowIndex).Values(_orderCount)
-                                _pageEntries(_rowIndex).Keys(_orderCount) = _lastLine
-                                _pageEntries(_rowIndex).Values(_orderCount) = ""
+                                _itemCount += 1
+                                ReDim Preserve _pageEntries(_orderCount).Keys(_itemCount)
+                                ReDim Preserve _pageEntries(_orderCount).Values(_itemCount)
+                                _pageEntries(_orderCount).Keys(_itemCount) = _lastLine
+                                _pageEntries(_orderCount).Values(_itemCount) = ""
 
                                 _isSaving = True
                                 _formState.IsRequired = False
@@ -443,13 +443,13 @@ Partial Public Class HistoryForm
                                 PushRecentLine(_lastLine)
 
                             ElseIf _isSaving AndAlso Not _formState.IsRequired Then
-                                _pageEntries(_rowIndex).Values(_orderCount) = _lastLine
+                                _pageEntries(_orderCount).Values(_itemCount) = _lastLine
                                 _isFirstPage = False
                                 _isSaving = False
                                 PushRecentLine(_lastLine)
 
                             ElseIf _isSaving AndAlso _formState.IsRequired Then
-                                _pageEntries(_rowIndex).Values(_orderCount) = _lastLine
+                                _pageEntries(_orderCount).Values(_itemCount) = _lastLine
                                 _isFirstPage = True
                                 _isSaving = False
                                 PushRecentLine(_lastLine)
@@ -491,9 +491,9 @@ Partial Public Class HistoryForm
         Dim _encoding As Encoding = Encoding.UTF8
 
         ' ファイル名定義
-        Dim _htmlText As String = ""
+        Dim _outputPath As String = ""
 
-        Dim _hasWritten As Boolean = True
+        Dim _isFirstRow As Boolean = True
 
         If RadioButtonSaveTypeHTML.Checked Then
 
@@ -501,14 +501,14 @@ Partial Public Class HistoryForm
                 Dim _htmlColumn As Integer = 0
                 Dim _textColumn As Integer = 0
                 _outputText = ""
-                _fileName = ""
-                _hasWritten = True
+                _pageText = ""
+                _isFirstRow = True
 
                 ' This result is also JSON-encoded. The next line turns \n into line breaks,
                 ' unescapes quotes and angle brackets, and drops literal \t sequences that end
                 ' a line.
-                _fileName = Await WebView.ExecuteScriptAsync("document.getElementsByClassName('your-orders-content-container__content')[0].outerHTML")
-                _fileName = _fileName.Replace("\n", vbNewLine).Replace("\""", """").Replace("\u003C", "<").Replace("\t" & vbNewLine, "")
+                _pageText = Await WebView.ExecuteScriptAsync("document.getElementsByClassName('your-orders-content-container__content')[0].outerHTML")
+                _pageText = _pageText.Replace("\n", vbNewLine).Replace("\""", """").Replace("\u003C", "<").Replace("\t" & vbNewLine, "")
 
                 ' HTML 表
                 _outputText = DecodeBase64Text(EncodedText102, False)
@@ -517,7 +517,7 @@ Partial Public Class HistoryForm
                 ' continues forward from the previous one. Images are paired with items only
                 ' as long as the page HTML lists them in the same order the parser stored
                 ' them.
-                For _tableDepth As Integer = 1 To _rowIndex
+                For _tableDepth As Integer = 1 To _orderCount
                     _outputText = _outputText & "<div class=""dl-area"">" & vbNewLine & "<div class=""ht-area"">" & vbNewLine &
                                   DecodeBase64Text(EncodedText110, False) & _pageEntries(_tableDepth).OrderDate.ToString("yyyy年MM月dd日") & "</h2></li></ul>" & vbNewLine &
                                   DecodeBase64Text(EncodedText111, False) & _pageEntries(_tableDepth).Total.ToString("N0") & DecodeBase64Text(EncodedText112, False) & vbNewLine &
@@ -531,21 +531,21 @@ Partial Public Class HistoryForm
                         ' Moves to the next "</div>" at or after the current position. If none
                         ' is left, IndexOf returns -1 and the next IndexOf call with that
                         ' start index throws, which ends the export in the Catch below.
-                        _textColumn = _fileName.IndexOf("</div>", _textColumn)
+                        _textColumn = _pageText.IndexOf("</div>", _textColumn)
 
                         ' A match at position 0 counts as not found. The start is set 14
                         ' characters past the start of the marker.
-                        If _fileName.IndexOf(DecodeBase64Text(EncodedText103, False), _textColumn) > 0 Then
-                            _htmlColumn = _fileName.IndexOf(DecodeBase64Text(EncodedText103, False), _textColumn) + 14
+                        If _pageText.IndexOf(DecodeBase64Text(EncodedText103, False), _textColumn) > 0 Then
+                            _htmlColumn = _pageText.IndexOf(DecodeBase64Text(EncodedText103, False), _textColumn) + 14
                         Else
                             _htmlColumn = -1
                         End If
 
-                        If _fileName.IndexOf(DecodeBase64Text(EncodedText106, False), _textColumn) > 0 Then
+                        If _pageText.IndexOf(DecodeBase64Text(EncodedText106, False), _textColumn) > 0 Then
                             ' Looks back from the EncodedText106 match to the last
                             ' EncodedText105 and adds 5. A result before _textColumn belongs
                             ' to an earlier item, so it is discarded.
-                            _spanCount = _fileName.LastIndexOf(DecodeBase64Text(EncodedText105, False), _fileName.IndexOf(DecodeBase64Text(EncodedText106, False), _textColumn)) + 5
+                            _spanCount = _pageText.LastIndexOf(DecodeBase64Text(EncodedText105, False), _pageText.IndexOf(DecodeBase64Text(EncodedText106, False), _textColumn)) + 5
                             If _spanCount < _textColumn Then _spanCount = -1
                         Else
                             _spanCount = -1
@@ -568,9 +568,9 @@ Partial Public Class HistoryForm
 
                             _outputText &= "<div class=""pt"">" & vbNewLine
 
-                            _spanCount = _fileName.IndexOf(DecodeBase64Text(EncodedText26, False), _textColumn)
-                            _dataRowCount = _fileName.IndexOf(DecodeBase64Text(EncodedText27, False), _textColumn)
-                            _totalRows = _fileName.IndexOf(DecodeBase64Text(EncodedText28, False), _textColumn)
+                            _spanCount = _pageText.IndexOf(DecodeBase64Text(EncodedText26, False), _textColumn)
+                            _dataRowCount = _pageText.IndexOf(DecodeBase64Text(EncodedText27, False), _textColumn)
+                            _totalRows = _pageText.IndexOf(DecodeBase64Text(EncodedText28, False), _textColumn)
 
                             Dim _columnMap As New Dictionary(Of String, Integer) From {
                                 {EncodedText26, _spanCount},
@@ -587,11 +587,11 @@ Partial Public Class HistoryForm
                                     ' characters past the start of the matched marker. For
                                     ' example, with a start of 100 and a match at 150,
                                     ' Substring(100, 54) takes characters 100 to 153.
-                                    _outputText = _outputText & DecodeBase64Text(EncodedText107, False) & DownloadImageAsBase64(_fileName.Substring(_textColumn, _currentPair.Value + 4 - _textColumn)) & """>"
+                                    _outputText = _outputText & DecodeBase64Text(EncodedText107, False) & DownloadImageAsBase64(_pageText.Substring(_textColumn, _currentPair.Value + 4 - _textColumn)) & """>"
                                 Case EncodedText27
-                                    _outputText = _outputText & DecodeBase64Text(EncodedText108, False) & DownloadImageAsBase64(_fileName.Substring(_textColumn, _currentPair.Value + 4 - _textColumn)) & """>"
+                                    _outputText = _outputText & DecodeBase64Text(EncodedText108, False) & DownloadImageAsBase64(_pageText.Substring(_textColumn, _currentPair.Value + 4 - _textColumn)) & """>"
                                 Case EncodedText28
-                                    _outputText = _outputText & DecodeBase64Text(EncodedText109, False) & DownloadImageAsBase64(_fileName.Substring(_textColumn, _currentPair.Value + 4 - _textColumn)) & """>"
+                                    _outputText = _outputText & DecodeBase64Text(EncodedText109, False) & DownloadImageAsBase64(_pageText.Substring(_textColumn, _currentPair.Value + 4 - _textColumn)) & """>"
                             End Select
                         End If
 
@@ -609,9 +609,9 @@ Partial Public Class HistoryForm
 
                 ' The file name uses the year of the first parsed order, entry 1, together
                 ' with the format-specific part.
-                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText23, False), _formState.SourceUri)
-                _formState.OutputFileName = Path.GetFileName(_htmlText)
-                File.WriteAllText(_htmlText, _outputText, _encoding)
+                _outputPath = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText23, False), _formState.SourceUri)
+                _formState.OutputFileName = Path.GetFileName(_outputPath)
+                File.WriteAllText(_outputPath, _outputText, _encoding)
 
                 LabelOutPutResult.Text = "[" & _formState.OutputFileName & "] " & DecodeBase64Text(EncodedText30, False)
 
@@ -646,30 +646,30 @@ Partial Public Class HistoryForm
             Try
                 _outputText = ""
                 ' One CSV row per item. Orders with several items repeat the date on each row.
-                For _maxRetries As Integer = 1 To _rowIndex
+                For _maxRetries As Integer = 1 To _orderCount
 
                     ' An order whose Keys array was never created throws here. The whole CSV
                     ' export then stops in the Catch below.
                     For _bufferOffset As Integer = 1 To _pageEntries(_maxRetries).Keys.Length - 1
                         ' The date goes on every row, but the total only on the first row of
                         ' each order; later rows leave that field empty.
-                        If _hasWritten Then
+                        If _isFirstRow Then
                             _outputText = _outputText & DecodeBase64Text(EncodedText10, False) & _pageEntries(_maxRetries).OrderDate.ToString("yyyy年MM月dd日") & DecodeBase64Text(EncodedText11, False) & _pageEntries(_maxRetries).Total & DecodeBase64Text(EncodedText11, False)
                         Else
                             _outputText = _outputText & DecodeBase64Text(EncodedText10, False) & _pageEntries(_maxRetries).OrderDate.ToString("yyyy年MM月dd日") & DecodeBase64Text(EncodedText11, False) & DecodeBase64Text(EncodedText11, False)
                         End If
 
                         _outputText = _outputText & _pageEntries(_maxRetries).Keys(_bufferOffset) & DecodeBase64Text(EncodedText11, False) & _pageEntries(_maxRetries).Values(_bufferOffset) & DecodeBase64Text(EncodedText10, False) & vbNewLine
-                        _hasWritten = False
+                        _isFirstRow = False
                     Next
 
                     ' Re-armed so the next order's first row carries its total again.
-                    _hasWritten = True
+                    _isFirstRow = True
                 Next
 
-                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText24, False), _formState.SourceUri)
-                _formState.OutputFileName = Path.GetFileName(_htmlText)
-                File.WriteAllText(_htmlText, _outputText, _encoding)
+                _outputPath = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText24, False), _formState.SourceUri)
+                _formState.OutputFileName = Path.GetFileName(_outputPath)
+                File.WriteAllText(_outputPath, _outputText, _encoding)
 
                 LabelOutPutResult.Text = "[" & _formState.OutputFileName & "] " & DecodeBase64Text(EncodedText30, False)
 
@@ -702,7 +702,7 @@ Partial Public Class HistoryForm
             Try
                 _outputText = ""
 
-                For _nodeDepth As Integer = 1 To _rowIndex
+                For _nodeDepth As Integer = 1 To _orderCount
 
                     ' One block per order: a date line and a total line in yen, then
                     ' alternating name and value lines for each item.
@@ -715,9 +715,9 @@ Partial Public Class HistoryForm
                     Next
                 Next
 
-                _htmlText = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText25, False), _formState.SourceUri)
-                _formState.OutputFileName = Path.GetFileName(_htmlText)
-                File.WriteAllText(_htmlText, _outputText, _encoding)
+                _outputPath = BuildPagePath(TextBoxPath.Text, _pageEntries(1).OrderDate.ToString("yyyy"), DecodeBase64Text(EncodedText25, False), _formState.SourceUri)
+                _formState.OutputFileName = Path.GetFileName(_outputPath)
+                File.WriteAllText(_outputPath, _outputText, _encoding)
 
                 LabelOutPutResult.Text = "[" & _formState.OutputFileName & "] " & DecodeBase64Text(EncodedText30, False)
 
