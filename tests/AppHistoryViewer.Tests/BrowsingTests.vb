@@ -2,8 +2,8 @@ Imports Microsoft.Web.WebView2.Core
 Imports Microsoft.Web.WebView2.WinForms
 
 ''' <summary>
-''' Jobs 2, 3, 4, 6 and 8: the order history and sign-in, the output folder, staying on the
-''' shop's site, and a missing browser runtime.
+''' The order history and sign-in, the output folder, staying on the shop's site, and a missing
+''' browser runtime.
 ''' </summary>
 Public Class BrowsingTests
 

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Job 5: saving the orders shown as HTML, CSV or text, its error paths, and the parsing rules
-''' that the save rests on.
+''' Saving the orders shown as HTML, CSV or text, its error paths, and the parsing rules that
+''' the save rests on.
 ''' </summary>
 Public Class SaveTests
 

@@ -1,7 +1,7 @@
 Imports Microsoft.Web.WebView2.WinForms
 
 ''' <summary>
-''' Jobs 1, 7 and 9: the start, the window size, and the AES functions.
+''' The start, the window size, and the AES functions.
 ''' </summary>
 Public Class StartTests
 
